@@ -66,6 +66,11 @@ Partial Class Laundry_ItemAmendment
         End Try
     End Function
 
+    'Client id of a control in the repeater's footer (the entry row).
+    Private Function FooterClientID(ByVal rpt As Repeater, ByVal id As String) As String
+        Return rpt.Controls(rpt.Controls.Count - 1).Controls(0).FindControl(id).ClientID
+    End Function
+
     Private Sub RunScript(ByVal Script As String, Optional addScriptTag As Boolean = False)
         If (addScriptTag = True) Then
             Script = "$(document).ready(function() {   " & _
@@ -277,7 +282,7 @@ Partial Class Laundry_ItemAmendment
                     End With
 
 
-                    RunScript("$('#rptItemSelection_txtITEMS').focus();$('#rptItemSelection_txtITEMS').click();", True)
+                    RunScript("$('#" & FooterClientID(rptItemSelection, "txtITEMS") & "').focus();$('#" & FooterClientID(rptItemSelection, "txtITEMS") & "').click();", True)
                     If RptProduction.Items.Count > 0 And rptItemSelection.Items.Count > 0 Then
                         RunScript("$('#cmdSave').removeAttr('disabled')")
                     Else
@@ -285,7 +290,7 @@ Partial Class Laundry_ItemAmendment
                     End If
 
                 Case "clearBaseRow"
-                    RunScript("$('#rptItemSelection_txtITEMS').val('');$('#rptItemSelection_txtQTY').val('');$('#rptItemSelection_txtITEMS').focus();", True)
+                    RunScript("$('#" & FooterClientID(rptItemSelection, "txtITEMS") & "').val('');$('#" & FooterClientID(rptItemSelection, "txtQTY") & "').val('');$('#" & FooterClientID(rptItemSelection, "txtITEMS") & "').focus();", True)
                     If RptProduction.Items.Count > 0 And rptItemSelection.Items.Count > 0 Then
                         RunScript("$('#cmdSave').removeAttr('disabled')")
                     Else
@@ -491,7 +496,7 @@ Partial Class Laundry_ItemAmendment
                     End If
 
                 Case "clearBaseRow"
-                    RunScript("$('#RptProduction_txtprodITEMS').val('');$('#RptProduction_txtprodQTY').val('');$('#RptProduction_txtprodITEMS').focus();", True)
+                    RunScript("$('#" & FooterClientID(RptProduction, "txtprodITEMS") & "').val('');$('#" & FooterClientID(RptProduction, "txtprodQTY") & "').val('');$('#" & FooterClientID(RptProduction, "txtprodITEMS") & "').focus();", True)
                     If RptProduction.Items.Count > 0 And rptItemSelection.Items.Count > 0 Then
                         RunScript("$('#cmdSave').removeAttr('disabled')")
                     Else
@@ -674,7 +679,7 @@ Partial Class Laundry_ItemAmendment
             ElseIf Dt.Rows.Count <= 0 Then
                 rptList.DataSource = Nothing
                 rptList.DataBind()
-                objGenFunction.RunScript(Me, "SetDatatable();", False)
+                objGenFunction.RunScript(Me, "SetDataTable();", False)
 
                 divview.Visible = True
                 rptList.DataSource = Dt
@@ -796,6 +801,16 @@ Partial Class Laundry_ItemAmendment
         Finally
 
         End Try
+    End Function
+
+    'Item lookup of the entry rows: the items whose name holds the text, with their code, name and live stock at the signed-in HO.
+    <WebMethod(EnableSession:=True)>
+    Public Shared Function GetItems(ByVal text As String) As List(Of String())
+        Dim items As New List(Of String())
+        For Each row As DataRow In New LaundryBLL().GetItemsWithStock(text, HttpContext.Current.Session("HoCode")).Rows
+            items.Add(New String() {row("ITEMCODE"), row("ITEMNAME"), row("LLN_STOCK")})
+        Next
+        Return items
     End Function
 
     Protected Sub btnSearch_Click(sender As Object, e As EventArgs) Handles btnSearch.Click
