@@ -23,7 +23,7 @@ start() {
     su postgres -c "psql -tAc \"SELECT 1 FROM pg_database WHERE datname = 'laundry'\"" | grep -q 1 ||
         su postgres -c "createdb -O laundry laundry"
     PGPASSWORD=laundry PGOPTIONS=--client-min-messages=warning psql -h 127.0.0.1 -U laundry -d laundry -q -v ON_ERROR_STOP=1 -f src/App_Data/schema.sql
-    dotnet build src/App.vbproj -nologo -v quiet
+    dotnet build src/App.vbproj -nologo -v quiet -clp:ErrorsOnly
     mkdir -p .run
     fastcgi-mono-server4 /applications=/:"$ROOT/src/" /socket=tcp:127.0.0.1:9000 > .run/fastcgi.log 2>&1 &
     echo $! > .run/fastcgi.pid
