@@ -39,5 +39,5 @@ start() {
 case "${1:-start}" in
     start) start ;;
     stop) stop ;;
-    test) start; trap stop EXIT; dotnet test tests/Tests.vbproj ;;
+    test) trap stop EXIT; start; dotnet test tests/Tests.vbproj ;;
 esac
