@@ -27,7 +27,7 @@ start() {
     mkdir -p .run
     fastcgi-mono-server4 /applications=/:"$ROOT/src/" /socket=tcp:127.0.0.1:9000 > .run/fastcgi.log 2>&1 &
     echo $! > .run/fastcgi.pid
-    nginx -p "$ROOT/" -c host/nginx.conf -e .run/nginx-error.log &
+    nginx -p "$ROOT/" -c host/nginx.conf -e .run/nginx-error.log > .run/nginx.log 2>&1 &
     for i in $(seq 60); do
         curl -sf -o /dev/null http://127.0.0.1:8080/Login.aspx && break
         sleep 1
