@@ -6,7 +6,6 @@
 set -e
 cd "$(dirname "$0")"
 ROOT=$(pwd)
-export MONO_IOMAP=all
 
 stop() {
     for f in .run/fastcgi.pid .run/nginx.pid; do

@@ -51,12 +51,13 @@ Public Class Visitor
         For i = 0 To pairs.Length - 1 Step 2
             form(Name(pairs(i))) = pairs(i + 1)
         Next
-        Dim clicked = Regex.Match(Html, "<input[^>]*name=""" & Regex.Escape(Name(button)) & """[^>]*>").Value
+        Dim target = Name(button)
+        Dim clicked = Regex.Match(Html, "<input[^>]*name=""" & Regex.Escape(target) & """[^>]*>").Value
         If clicked.Contains("type=""image""") Then
-            form(Name(button) & ".x") = "1"
-            form(Name(button) & ".y") = "1"
+            form(target & ".x") = "1"
+            form(target & ".y") = "1"
         ElseIf clicked <> "" Then
-            form(Name(button)) = "x"
+            form(target) = "x"
         Else
             form("__EVENTTARGET") = button
         End If
