@@ -570,6 +570,7 @@ Partial Class Laundry_ItemAmendment
                 e = New RepeaterCommandEventArgs(rptItemSelection.Controls(rptItemSelection.Controls.Count - 1), btn, arg)
 
                 rptItemSelection_ItemCommand(btn, e)
+                If ViewState("Added") <> "Y" Then Return False
             End If
 
             With rptItemSelection
@@ -624,6 +625,7 @@ Partial Class Laundry_ItemAmendment
                 RunScript("ShowError('Warning','Sorry, Unable to save...Something went wrong ');")
             End If
         Catch ex As Exception
+            RunScript("ShowError('Warning','Sorry, Unable to save...Something went wrong ');")
             Dim Genfunc As New GenFunction
             Genfunc.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
         Finally
@@ -797,6 +799,7 @@ Partial Class Laundry_ItemAmendment
                 RunScript("ShowError('Warning','Sorry, Unable to save...Something went wrong ');")
             End If
         Catch ex As Exception
+            RunScript("ShowError('Warning','Sorry, Unable to save...Something went wrong ');")
             objGenFunction.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & HttpContext.Current.Request.RawUrl, ex, "", "")
         Finally
 
