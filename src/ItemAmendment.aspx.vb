@@ -85,17 +85,11 @@ Partial Class Laundry_ItemAmendment
 
         Dim tbl As DataTable
         Dim row As DataRow
-        Dim slno, retSlno, i As Integer
-
-
-        Dim pageAdded As Boolean
-        Dim objLaundryBLL As LaundryBLL
+        Dim retSlno, i As Integer
 
         Try
             tbl = New DataTable()
             retSlno = 0
-            slno = 0
-            pageAdded = False
 
             tbl.Columns.Add("SLno")
             tbl.Columns.Add("ITEMCODE")
@@ -152,7 +146,6 @@ Partial Class Laundry_ItemAmendment
                             row("RemoveMode") = DirectCast(.Items(i).FindControl("hidRemove"), System.Web.UI.HtmlControls.HtmlInputHidden).Value
                             row("SaveMode") = DirectCast(.Items(i).FindControl("hidSaved"), System.Web.UI.HtmlControls.HtmlInputHidden).Value
                             row("LDN_SLNO") = DirectCast(.Items(i).FindControl("hdnoldslno"), System.Web.UI.HtmlControls.HtmlInputHidden).Value
-                            slno = row("SLno")
                             tbl.Rows.Add(row)
 
                         Next
@@ -189,7 +182,6 @@ Partial Class Laundry_ItemAmendment
                         row("LLN_STOCK") = DirectCast(.FindControl("txtstock"), System.Web.UI.HtmlControls.HtmlInputHidden).Value
                         row("LDN_DQTY") = DirectCast(.FindControl("txtQTY"), System.Web.UI.WebControls.TextBox).Text
                         row("LDN_SLNO") = DirectCast(.FindControl("txtoldslno"), System.Web.UI.HtmlControls.HtmlInputHidden).Value
-                        slno = row("SLno")
                         If tbl.Select("ITEMCODE='" & DirectCast(.FindControl("txtITEMhideList"), System.Web.UI.HtmlControls.HtmlInputHidden).Value & "'").Count = 0 Then
                             tbl.Rows.Add(row)
                         End If
@@ -246,9 +238,6 @@ Partial Class Laundry_ItemAmendment
 
                 Case "EditRow"
                     hdnMode.Value = "E"
-
-                    objLaundryBLL = New LaundryBLL()
-
 
                     With rptItemSelection
 
@@ -313,15 +302,11 @@ Partial Class Laundry_ItemAmendment
 
         Dim tbl As DataTable
         Dim row As DataRow
-        Dim slno, retSlno, i As Integer
-        Dim pageAdded As Boolean
-        Dim objLaundryBLL As LaundryBLL
+        Dim retSlno, i As Integer
 
         Try
             tbl = New DataTable()
             retSlno = 0
-            slno = 0
-            pageAdded = False
 
             tbl.Columns.Add("ProdSLno")
             tbl.Columns.Add("ProdITEMCODE")
@@ -377,7 +362,6 @@ Partial Class Laundry_ItemAmendment
                             row("ProdRemoveMode") = DirectCast(.Items(i).FindControl("hidprodRemove"), System.Web.UI.HtmlControls.HtmlInputHidden).Value
                             row("ProdSaveMode") = DirectCast(.Items(i).FindControl("hidprodSaved"), System.Web.UI.HtmlControls.HtmlInputHidden).Value
                             row("ProdLDN_SLNO") = DirectCast(.Items(i).FindControl("hdnprodoldslno"), System.Web.UI.HtmlControls.HtmlInputHidden).Value
-                            slno = row("ProdSLno")
                             tbl.Rows.Add(row)
 
                         Next
@@ -405,7 +389,6 @@ Partial Class Laundry_ItemAmendment
                         row("ProdITEMNAME") = DirectCast(.FindControl("txtprodITEMS"), System.Web.UI.WebControls.TextBox).Text
                         row("ProdLDN_DQTY") = DirectCast(.FindControl("txtprodQTY"), System.Web.UI.WebControls.TextBox).Text
                         row("ProdLDN_SLNO") = DirectCast(.FindControl("txtprodoldslno"), System.Web.UI.HtmlControls.HtmlInputHidden).Value
-                        slno = row("ProdSLno")
                         If tbl.Select("ProdITEMCODE='" & DirectCast(.FindControl("txtprodITEMhideList"), System.Web.UI.HtmlControls.HtmlInputHidden).Value & "'").Count = 0 Then
                             tbl.Rows.Add(row)
                         End If
@@ -459,9 +442,6 @@ Partial Class Laundry_ItemAmendment
 
                 Case "EditRow"
                     hdnprodMode.Value = "E"
-
-                    objLaundryBLL = New LaundryBLL()
-
 
                     With RptProduction
 
@@ -551,7 +531,6 @@ Partial Class Laundry_ItemAmendment
             Dim objWard As New LLDamageEntryDto
             Dim objLaundryBLL As New LaundryBLL
             Dim objGenFunction As New GenFunction
-            Dim dt As New DataTable
             Dim objAmendment As New Cylaza.Sysatro.CAS.Core.LLAmendment
             Dim CategoryList As New List(Of LLDamageEntrylist)
             Dim objissue As New LLissueReceiptDto
@@ -735,9 +714,7 @@ Partial Class Laundry_ItemAmendment
 
     Protected Sub hidshow_Click(sender As Object, e As EventArgs) Handles hidshow.Click
         Dim objLaundryBLL As New LaundryBLL
-        Dim objGenFunction As New GenFunction
         Dim Dt, Dt1 As New DataTable
-        Dim i As Integer = 0
         If hidamdslno.Value = "" Then
             RunScript("ShowError('Warning','Something went wrong ');")
 
@@ -773,7 +750,6 @@ Partial Class Laundry_ItemAmendment
     End Sub
 
     Function cancelamendeditems() As Boolean
-        Dim dt As New DataTable
         Dim objLaundryBLL As New LaundryBLL
         Dim objGenFunction As New GenFunction
         dim retval As Boolean
@@ -781,7 +757,6 @@ Partial Class Laundry_ItemAmendment
 
             If (Rptamnd.Items.Count > 0) Then
 
-                Dim ianumber As Integer = CInt(Val(hidianno.Value))
                 retval = objLaundryBLL.cancelAmendingItems(hidianno.Value)
 
             Else
