@@ -111,22 +111,22 @@ Partial Class Laundry_ItemAmendment
                     With rptItemSelection.Controls(rptItemSelection.Controls.Count - 1).Controls(0)
                         If DirectCast(.FindControl("txtITEMS"), System.Web.UI.WebControls.TextBox).Text = "" Then
                             RunScript("ShowError('Warning','Item Name cannot be blank');")
-                            DirectCast(.FindControl("txtITEMS"), System.Web.UI.WebControls.TextBox).Focus()
+                            .FindControl("txtITEMS").Focus()
                             Return
                         End If
                         If DirectCast(.FindControl("txtQTY"), System.Web.UI.WebControls.TextBox).Text = "" Then
                             RunScript("ShowError('Warning','Quantity cannot be blank');")
-                            DirectCast(.FindControl("txtQTY"), System.Web.UI.WebControls.TextBox).Focus()
+                            .FindControl("txtQTY").Focus()
                             Return
                         End If
                         If Convert.ToDecimal(DirectCast(.FindControl("txtQTY"), System.Web.UI.WebControls.TextBox).Text) <= 0 Then
                             RunScript("ShowError('Warning','Quantity cannot be zero');")
-                            DirectCast(.FindControl("txtQTY"), System.Web.UI.WebControls.TextBox).Focus()
+                            .FindControl("txtQTY").Focus()
                             Return
                         End If
                         If DirectCast(.FindControl("txtITEMhideList"), System.Web.UI.HtmlControls.HtmlInputHidden).Value = "" Then
                             RunScript("ShowError('Warning','Please enter a valid item');")
-                            DirectCast(.FindControl("txtITEMS"), System.Web.UI.WebControls.TextBox).Focus()
+                            .FindControl("txtITEMS").Focus()
                             Return
                         End If
                     End With
@@ -166,13 +166,13 @@ Partial Class Laundry_ItemAmendment
                             row("SaveMode") = 0
                         Else
                             RunScript("ShowError('Warning','Item already added');")
-                            DirectCast(.FindControl("txtITEMS"), System.Web.UI.WebControls.TextBox).Focus()
+                            .FindControl("txtITEMS").Focus()
                             Return
                         End If
 
                         If Val(DirectCast(.FindControl("txtQTY"), System.Web.UI.WebControls.TextBox).Text) > Val(DirectCast(.FindControl("txtstock"), System.Web.UI.HtmlControls.HtmlInputHidden).Value) Then
                             RunScript("ShowError('Warning','Consumed item quantiy should be less than the live stock');")
-                            DirectCast(.FindControl("txtQTY"), System.Web.UI.WebControls.TextBox).Focus()
+                            .FindControl("txtQTY").Focus()
                             Return
                         End If
 
@@ -327,23 +327,23 @@ Partial Class Laundry_ItemAmendment
                     With RptProduction.Controls(RptProduction.Controls.Count - 1).Controls(0)
                         If DirectCast(.FindControl("txtprodITEMS"), System.Web.UI.WebControls.TextBox).Text = "" Then
                             RunScript("ShowError('Warning','Item Name cannot be blank');")
-                            DirectCast(.FindControl("txtprodITEMS"), System.Web.UI.WebControls.TextBox).Focus()
+                            .FindControl("txtprodITEMS").Focus()
                             Return
                         End If
                         If DirectCast(.FindControl("txtprodQTY"), System.Web.UI.WebControls.TextBox).Text = "" Then
                             RunScript("ShowError('Warning','Quantity cannot be blank');")
-                            DirectCast(.FindControl("txtprodQTY"), System.Web.UI.WebControls.TextBox).Focus()
+                            .FindControl("txtprodQTY").Focus()
                             Return
                         End If
                         If Convert.ToDecimal(DirectCast(.FindControl("txtprodQTY"), System.Web.UI.WebControls.TextBox).Text) <= 0 Then
                             RunScript("ShowError('Warning','Quantity cannot be zero');")
-                            DirectCast(.FindControl("txtprodQTY"), System.Web.UI.WebControls.TextBox).Focus()
+                            .FindControl("txtprodQTY").Focus()
                             Return
                         End If
 
                         If DirectCast(.FindControl("txtprodITEMhideList"), System.Web.UI.HtmlControls.HtmlInputHidden).Value = "" Then
                             RunScript("ShowError('Warning','Please enter a valid item');")
-                            DirectCast(.FindControl("txtprodITEMS"), System.Web.UI.WebControls.TextBox).Focus()
+                            .FindControl("txtprodITEMS").Focus()
                             Return
                         End If
                     End With
@@ -382,7 +382,7 @@ Partial Class Laundry_ItemAmendment
                             row("ProdSaveMode") = 0
                         Else
                             RunScript("ShowError('Warning','Item already added');")
-                            DirectCast(.FindControl("txtprodITEMS"), System.Web.UI.WebControls.TextBox).Focus()
+                            .FindControl("txtprodITEMS").Focus()
                             Return
                         End If
                         row("ProdITEMCODE") = DirectCast(.FindControl("txtprodITEMhideList"), System.Web.UI.HtmlControls.HtmlInputHidden).Value
