@@ -528,11 +528,11 @@ Partial Class Laundry_ItemAmendment
 
     Private Function SaveGeneratedItems() As Boolean
         Try
-            Dim objWard As New LLDamageEntryDto
+            Dim objDamage As New LLDamageEntryDto
             Dim objLaundryBLL As New LaundryBLL
             Dim objGenFunction As New GenFunction
             Dim objAmendment As New Cylaza.Sysatro.CAS.Core.LLAmendment
-            Dim CategoryList As New List(Of LLDamageEntrylist)
+            Dim consumedList As New List(Of LLDamageEntrylist)
             Dim objissue As New LLissueReceiptDto
             Dim itemlist As New List(Of LLissueReceiptITEMdto)
 
@@ -555,23 +555,23 @@ Partial Class Laundry_ItemAmendment
             With rptItemSelection
                 For i = 0 To rptItemSelection.Items.Count - 1
 
-                    Dim Category As New LLDamageEntrylist
-                    Category.MHCode = Session("HoCode")
-                    Category.UserCode = Session("UserCode")
-                    Category.Itemcode = DirectCast(.Items(i).FindControl("hidItemCode"), System.Web.UI.HtmlControls.HtmlInputHidden).Value
+                    Dim consumed As New LLDamageEntrylist
+                    consumed.MHCode = Session("HoCode")
+                    consumed.UserCode = Session("UserCode")
+                    consumed.Itemcode = DirectCast(.Items(i).FindControl("hidItemCode"), System.Web.UI.HtmlControls.HtmlInputHidden).Value
 
-                    Category.Qty = DirectCast(.Items(i).FindControl("hidQty"), System.Web.UI.HtmlControls.HtmlInputHidden).Value
-                    Category.Remark = "AMD"
-                    Category.LDCCancel = "N"
+                    consumed.Qty = DirectCast(.Items(i).FindControl("hidQty"), System.Web.UI.HtmlControls.HtmlInputHidden).Value
+                    consumed.Remark = "AMD"
+                    consumed.LDCCancel = "N"
                     If DirectCast(.Items(i).FindControl("hdnoldslno"), System.Web.UI.HtmlControls.HtmlInputHidden).Value <> "" Then
-                        Category.oldslno = DirectCast(.Items(i).FindControl("hdnoldslno"), System.Web.UI.HtmlControls.HtmlInputHidden).Value
+                        consumed.oldslno = DirectCast(.Items(i).FindControl("hdnoldslno"), System.Web.UI.HtmlControls.HtmlInputHidden).Value
                     Else
-                        Category.oldslno = 0
+                        consumed.oldslno = 0
                     End If
-                    CategoryList.Add(Category)
+                    consumedList.Add(consumed)
                 Next
             End With
-            objWard.ItemList = CategoryList
+            objDamage.ItemList = consumedList
 
             objissue.Remarks = "Damage"
             objissue.UserCode = Session("UserCode")
@@ -590,7 +590,7 @@ Partial Class Laundry_ItemAmendment
             objAmendment.MH_CODE = Session("HoCode")
             objAmendment.US_CODE = Session("UserCode")
             If rptItemSelection.Items.Count > 0 Then
-                retval = objLaundryBLL.InsertAmendingItems(objWard, objissue, objAmendment)
+                retval = objLaundryBLL.InsertAmendingItems(objDamage, objissue, objAmendment)
             Else
                 retval = False
                 RunScript("ShowError('Warning','No Data to Save.');")
